@@ -37,7 +37,7 @@ Public Class Coberturas
     ''' indice arrives as text and CInt converts it. Non-numeric text throws InvalidCastException,
     ''' and halves round to even, so "2.5" becomes 2.
     ''' </summary>
-    Public Sub New(ByVal indice As String, ByVal habilitada As Boolean, ByVal nombreTipoCobertura As String, ByVal montoSumaAsegurada As Decimal, ByVal montoDeducible As Decimal)
+    Public Sub New(ByVal indice As String, ByVal habilitada As Boolean, ByVal nombreTipoCobertura As String, Optional ByVal montoSumaAsegurada As Decimal = 0, Optional ByVal montoDeducible As Decimal = 0)
         Me.indice = CInt(indice)
         Me.habilitada = habilitada
         Me.nombreTipoCobertura = nombreTipoCobertura

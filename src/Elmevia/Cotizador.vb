@@ -124,8 +124,7 @@ Public Class Cotizador
                 Resp = _Resp.operacion.mensaje
                 Return Nothing
             End If
-            Dim _Prod As List(Of obj.data) = New List(Of Elmevia.obj.data)
-            Return _Prod(0).nombre
+            Return _Resp
         Catch ex As Exception
             Resp = ex.Message
             midryx.Logs.Instancia().Log("CotizarErr-" + NoCotizacion, Resp.ToString())
