@@ -9,7 +9,7 @@ Module Ejemplo
     Function Main(ByVal args As String()) As Integer
         Dim arg = Function(i As Integer, omision As String) If(args.Length > i, args(i), omision)
         Dim prod As cProducto = CInt(arg(0, "1"))
-        Dim paquete As String = arg(4, "Amplia"), pago As String = arg(5, "Mensual")
+        Dim anio As Integer = CInt(arg(3, "2022")), paquete As String = arg(4, "Amplia"), pago As String = arg(5, "Mensual")
         Dim c As Cotizador = Cotizador.Instancia()
         Dim num As String = "EJEMPLO-" & Date.Now.ToString("yyyyMMddHHmmss")
         Dim resp As String = ""
@@ -33,8 +33,8 @@ Module Ejemplo
         For Each v In versiones
             Console.WriteLine("Versión " & v.nombre & ": " & String.Join(", ", v.modelosVehiculo.Select(Function(x) x.anio & " " & x.claveElmevia)))
         Next
-        Dim modelo As datav = versiones.SelectMany(Function(v) v.modelosVehiculo).FirstOrDefault(Function(x) x.anio = CInt(arg(3, "2022")))
-        If modelo Is Nothing Then Return Falla("Modelo " & arg(3, "2022"), "no está en las versiones")
+        Dim modelo As datav = versiones.SelectMany(Function(v) v.modelosVehiculo).FirstOrDefault(Function(x) x.anio = anio)
+        If modelo Is Nothing Then Return Falla("Modelo " & anio, "no está en las versiones")
 
         Dim taxi As Boolean = prod = cProducto.Taxi
         Dim plan As New Plan With {.nombreProducto = nombre, .claveIntermediario = "", .nombreCategoria = If(taxi, Custom.CategoriaTaxi, Custom.Categoria),
