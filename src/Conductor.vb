@@ -3,7 +3,7 @@ Public Class Conductor
     Public Property apellidoPaterno As String
     Public Property apellidoMaterno As String
     Public Property sexo As String
-    Public Property numeroLicencia As Integer
+    Public Property numeroLicencia As String
 
     ''' <summary>
     ''' This is the only constructor, so Newtonsoft.Json binds JSON fields to its parameters by
@@ -18,7 +18,6 @@ Public Class Conductor
         Me.apellidoPaterno = apellidoPaterno
         Me.apellidoMaterno = apellidoMaterno
         Me.sexo = sexo
-        ' Converted to Integer here: "0123" becomes 123, and non-numeric text throws.
         Me.numeroLicencia = numeroLicencia
     End Sub
 

@@ -33,10 +33,11 @@ Public Class CotizadorTests
         Return c.Guardar("T-GUARDAR", Recalculo(Of CotizacionReq)(), "", resp).data.polizas(0)
     End Function
 
-    Private Function Emitida() As Poliza
+    Private Function Emitida(Optional ByVal num As String = "T-EMITIR") As Poliza
         Dim req As New EmisionReq With {.numCotizacion = Guardada().numCotizacion, .conductoCobro = New Cobro With {.conducto = "EFECTIVO"},
-            .vehiculoEmision = New VehiculoEmision With {.numPlaca = "ABC1234", .numSerie = "3N1CN7AD5ZK123456", .numMotor = "HR16"}}
-        Return c.Emitir("T-EMITIR", req, "", resp).data.polizas(0)
+            .vehiculoEmision = New VehiculoEmision With {.numPlaca = "ABC1234", .numSerie = "3N1CN7AD5ZK123456", .numMotor = "HR16"},
+            .conductores = New List(Of Conductor) From {New Conductor("ANA", "LOPEZ", "RUIZ", "F", "0123456")}}
+        Return c.Emitir(num, req, "", resp).data.polizas(0)
     End Function
 
     <Fact>
@@ -89,10 +90,13 @@ Public Class CotizadorTests
 
     <Fact>
     Public Sub EmitirDaLaPolizaDeLaCotizacion()
-        Dim pol As Poliza = Emitida()
+        Dim num As String = "T-EMITIR-" & Guid.NewGuid().ToString("N")
+        Dim pol As Poliza = Emitida(num)
         Assert.NotEmpty(pol.numPoliza)
         Assert.Equal("ABC1234", pol.certificado.vehiculo.numPlaca)
         Assert.Equal(4, pol.recibos.Count)
+        Dim log As String = String.Concat(Directory.GetFiles(Path.Combine(AppContext.BaseDirectory, "Logs")).Select(AddressOf File.ReadAllText))
+        Assert.Contains("""numeroLicencia"":""0123456""", log.Split(vbLf).Single(Function(l) l.Contains(vbTab & "EmitirReq-" & num & vbTab)))
     End Sub
 
     <Fact>

@@ -243,14 +243,16 @@ Public Class Cotizador
             ' GetRequestStream is called.
             request.ContentLength = byteContent.Length
             request.ContentType = "application/json; charset=utf-8"
-            Dim writer As Stream = request.GetRequestStream()
-            writer.Write(byteContent, 0, byteContent.Length)
+            Using writer As Stream = request.GetRequestStream()
+                writer.Write(byteContent, 0, byteContent.Length)
+            End Using
         End If
         Try
             ' An HTTP error status makes GetResponse throw. The result is then False with the
             ' exception message, not the server's response body.
-            Dim httpResponse As HttpWebResponse = request.GetResponse()
-            respuesta = New StreamReader(httpResponse.GetResponseStream()).ReadToEnd
+            Using httpResponse As HttpWebResponse = request.GetResponse(), reader As New StreamReader(httpResponse.GetResponseStream())
+                respuesta = reader.ReadToEnd
+            End Using
             Return True
         Catch ex As Exception
             respuesta = ex.Message
@@ -270,8 +272,9 @@ Public Class Cotizador
         request.Headers("numOficina") = Oficina
         request.Headers("nombreRamo") = cfig.nombreRamo
         Try
-            Dim httpResponse As HttpWebResponse = request.GetResponse()
-            respuesta = New StreamReader(httpResponse.GetResponseStream()).ReadToEnd
+            Using httpResponse As HttpWebResponse = request.GetResponse(), reader As New StreamReader(httpResponse.GetResponseStream())
+                respuesta = reader.ReadToEnd
+            End Using
             Return True
         Catch ex As Exception
             respuesta = ex.Message
