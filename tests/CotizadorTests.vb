@@ -33,6 +33,10 @@ Public Class CotizadorTests
         Return c.Guardar("T-GUARDAR", Recalculo(Of CotizacionReq)(), "", resp).data.polizas(0)
     End Function
 
+    Private Shared Function Registro() As String
+        Return String.Concat(Directory.GetFiles(Path.Combine(AppContext.BaseDirectory, "Logs")).Select(AddressOf File.ReadAllText))
+    End Function
+
     Private Function Emitida(Optional ByVal num As String = "T-EMITIR") As Poliza
         Dim req As New EmisionReq With {.numCotizacion = Guardada().numCotizacion, .conductoCobro = New Cobro With {.conducto = "EFECTIVO"},
             .vehiculoEmision = New VehiculoEmision With {.numPlaca = "ABC1234", .numSerie = "3N1CN7AD5ZK123456", .numMotor = "HR16"},
@@ -95,7 +99,7 @@ Public Class CotizadorTests
         Assert.NotEmpty(pol.numPoliza)
         Assert.Equal("ABC1234", pol.certificado.vehiculo.numPlaca)
         Assert.Equal(4, pol.recibos.Count)
-        Dim log As String = String.Concat(Directory.GetFiles(Path.Combine(AppContext.BaseDirectory, "Logs")).Select(AddressOf File.ReadAllText))
+        Dim log As String = Registro()
         Assert.Contains("""numeroLicencia"":""0123456""", log.Split(vbLf).Single(Function(l) l.Contains(vbTab & "EmitirReq-" & num & vbTab)))
     End Sub
 
@@ -131,7 +135,7 @@ Public Class CotizadorTests
     Public Sub LasEntradasLleganAlLogConSusNombres()
         Dim num As String = "T-LOG-" & Guid.NewGuid().ToString("N")
         c.Cotizar(num, NuevoPlan(), "", resp)
-        Dim log As String = String.Concat(Directory.GetFiles(Path.Combine(AppContext.BaseDirectory, "Logs")).Select(AddressOf File.ReadAllText))
+        Dim log As String = Registro()
         Assert.Contains(vbTab & "CotizarReq-" & num & vbTab & "{", log)
         Assert.Contains(vbTab & "CotizarRes-" & num & vbTab & "{", log)
         Assert.DoesNotContain("CotizarErr-" & num, log)
