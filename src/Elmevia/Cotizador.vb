@@ -54,7 +54,7 @@ Public Class Cotizador
             Return _Prod(0).nombre
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("ProductoErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("ProductoErr-" + NoCotizacion, Resp)
             Return ""
         End Try
     End Function
@@ -71,7 +71,7 @@ Public Class Cotizador
             Return _Resp.data.categorias
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("MarcaErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("MarcaErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
@@ -88,7 +88,7 @@ Public Class Cotizador
             Return _Resp.data.categorias
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("ModeloErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("ModeloErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
@@ -107,7 +107,7 @@ Public Class Cotizador
             Return _Resp.data.categorias
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("VersionErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("VersionErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
@@ -127,7 +127,7 @@ Public Class Cotizador
             Return _Resp
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("CotizarErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("CotizarErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
@@ -151,7 +151,7 @@ Public Class Cotizador
             Return _Resp
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("PreCotizarErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("PreCotizarErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
@@ -172,7 +172,7 @@ Public Class Cotizador
             Return _Resp
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("CotizarErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("CotizarErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
@@ -191,7 +191,7 @@ Public Class Cotizador
             Return _Resp
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("EmitirErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("EmitirErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
@@ -210,7 +210,7 @@ Public Class Cotizador
             Return _Resp
         Catch ex As Exception
             Resp = ex.Message
-            midryx.Logs.Instancia().Log("ImprimirErr-" + NoCotizacion, Resp.ToString())
+            midryx.Logs.Instancia().Log("ImprimirErr-" + NoCotizacion, Resp)
             Return Nothing
         End Try
     End Function
