@@ -49,9 +49,9 @@ Public Class Cotizador
                 Resp = _Resp.operacion.mensaje
                 Return Nothing
             End If
-            ' If no product matches, _Prod(0) throws and the catch below returns an empty string.
-            Dim _Prod As List(Of obj.data) = _Resp.data.productos.FindAll(Function(p) p.id = Req.Producto)
-            Return _Prod(0).nombre
+            ' If no product matches, indexing the empty list throws and the catch below returns an
+            ' empty string.
+            Return _Resp.data.productos.FindAll(Function(p) p.id = Req.Producto)(0).nombre
         Catch ex As Exception
             Resp = ex.Message
             midryx.Logs.Instancia().Log("ProductoErr-" + NoCotizacion, Resp)
@@ -223,12 +223,10 @@ Public Class Cotizador
         request.Method = "POST"
         ' TimeMaxCot is in seconds and Timeout is in milliseconds, for example 30 becomes 30000.
         request.Timeout = midryx.General.TimeMaxCot * 1000
-        Dim _Uri As New System.Uri(url)
         ' Basic credentials are registered for this exact URI. HttpWebRequest sends them only
         ' after the server answers with an authentication challenge.
         Dim _Cred As CredentialCache = New CredentialCache()
-        Dim _Pwd As Net.NetworkCredential = New NetworkCredential(cfig.USER, cfig.PASS)
-        _Cred.Add(_Uri, "Basic", _Pwd)
+        _Cred.Add(New Uri(url), "Basic", New NetworkCredential(cfig.USER, cfig.PASS))
         request.Credentials = _Cred
         ' Every request carries the usuario, numOficina and nombreRamo headers, in both POST_ and
         ' GET_.
@@ -237,8 +235,7 @@ Public Class Cotizador
         request.Headers("nombreRamo") = cfig.nombreRamo
         ' An empty body sends no content and sets no Content-Length or Content-Type.
         If jsonContent <> "" Then
-            Dim encoding As UTF8Encoding = New UTF8Encoding()
-            Dim byteContent As Byte() = encoding.GetBytes(jsonContent)
+            Dim byteContent As Byte() = New UTF8Encoding().GetBytes(jsonContent)
             ' The length is the UTF-8 byte count, not the character count. It must be set before
             ' GetRequestStream is called.
             request.ContentLength = byteContent.Length
@@ -263,10 +260,8 @@ Public Class Cotizador
         Dim request As HttpWebRequest = WebRequest.Create(url)
         request.Method = "GET"
         request.Timeout = midryx.General.TimeMaxCot * 1000
-        Dim _Uri As New System.Uri(url)
         Dim _Cred As CredentialCache = New CredentialCache()
-        Dim _Pwd As Net.NetworkCredential = New NetworkCredential(cfig.USER, cfig.PASS)
-        _Cred.Add(_Uri, "Basic", _Pwd)
+        _Cred.Add(New Uri(url), "Basic", New NetworkCredential(cfig.USER, cfig.PASS))
         request.Credentials = _Cred
         request.Headers("usuario") = cfig.Usuario
         request.Headers("numOficina") = Oficina
