@@ -46,7 +46,7 @@ Public Class CotizadorTests
 
     <Fact>
     Public Sub GetProductoDaElNombreDelProducto()
-        Assert.Equal("TAXI", c.GetProducto("T-PRODUCTO", New Token With {.Producto = 16}, resp))
+        Assert.Equal("TAXI", c.GetProducto("T-PRODUCTO", New Token With {.Producto = cProducto.Taxi}, resp))
     End Sub
 
     <Fact>
